@@ -2,6 +2,13 @@ Public Class frmErrHandle
 
     Public ex As Exception
 
+    Public Shared Sub ErrHandle(ByVal ex As Exception, ByVal functionName As String)
+        Dim frm As New frmErrHandle
+        frm.ex = ex
+        frm.Text &= " (" & functionName & ")"
+        frm.ShowDialog()
+    End Sub
+
     Private Sub C1Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Me.Close()
     End Sub

@@ -66,7 +66,7 @@ Partial Public Class frmMain
 
             If hasNewVersion Then
                 Me.Text = "Auto Updater ECUS4NET (Downloading...)"
-                CopyURLToFile("http://updates.example/ecus/ECUS4NETUpdateAuto.EXE")
+                CopyURLToFile(UpdateServer & "ECUS4NETUpdateAuto.EXE")
                 Me.Text = "Auto Updater ECUS4NET"
             End If
 
