@@ -3,10 +3,11 @@ Public Class frmErrHandle
     Public ex As Exception
 
     Public Shared Sub ErrHandle(ByVal ex As Exception, ByVal functionName As String)
-        Dim frm As New frmErrHandle
-        frm.ex = ex
-        frm.Text &= " (" & functionName & ")"
-        frm.ShowDialog()
+        Using frm As New frmErrHandle
+            frm.ex = ex
+            frm.Text &= " (" & functionName & ")"
+            frm.ShowDialog()
+        End Using
     End Sub
 
     Private Sub C1Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
