@@ -72,6 +72,10 @@ Public Class UpdateTests
         File.Delete(downloaded)
         Assert.False(main.checkUpdateProduct())
         Assert.False(File.Exists(downloaded))
+
+        'the shipped setting fetches the update over HTTPS
+        Dim shipped As Configuration.Configuration = Configuration.ConfigurationManager.OpenExeConfiguration(Path.Combine(Application.StartupPath, "ECUS4NETUpdater.exe"))
+        Assert.StartsWith("https://", shipped.AppSettings.Settings("UpdateServer").Value)
     End Sub
 
     <Fact>
