@@ -35,7 +35,9 @@ Public Module GlobalProject
     'Ngày của bản cập nhật mới nhất trên máy chủ, "" khi không kết nối được
     Public Function GetLastUpdate() As String
         Try
-            Return New WebClient().DownloadString(UpdateServer & "LastUpdate.txt").Trim()
+            Using client As New WebClient
+                Return client.DownloadString(UpdateServer & "LastUpdate.txt").Trim()
+            End Using
         Catch ex As WebException
             Return ""
         End Try

@@ -88,31 +88,33 @@ Partial Public Class frmMain
         Dim asmname As String = Reflection.Assembly.GetEntryAssembly.GetName.Name
         Dim retVal As Boolean = False
         Try
-            Dim request As New WebClient
-            Dim response As New IO.StreamReader(request.OpenRead(RemoteUri))
-            Dim strResult As String = response.ReadToEnd
-            response.Close()
+            Using request As New WebClient
+                Dim strResult As String
+                Using response As New IO.StreamReader(request.OpenRead(RemoteUri))
+                    strResult = response.ReadToEnd
+                End Using
 
-            If strResult <> "" Then
-                Dim strRes() As String = Split(strResult, "|")
+                If strResult <> "" Then
+                    Dim strRes() As String = Split(strResult, "|")
 
-                If strRes(0) > Application.ProductVersion Then
-                    If FileIO.FileSystem.FileExists(Application.StartupPath & "\ECUS4NETUpdateAuto.exe") Then
-                        Kill(Application.StartupPath & "\ECUS4NETUpdateAuto.exe")
+                    If strRes(0) > Application.ProductVersion Then
+                        If FileIO.FileSystem.FileExists(Application.StartupPath & "\ECUS4NETUpdateAuto.exe") Then
+                            Kill(Application.StartupPath & "\ECUS4NETUpdateAuto.exe")
+                        End If
+                        request.DownloadFile(RemoteUri, Application.StartupPath & "\ECUS4NETUpdateAuto.exe")
+                        Dim strCurrDate As String = Format(newDate, "dd/MM/yyyy")
+
+                        RegWriteRegistry(Reg_Key_LocalMachine, Reg_Key_ECUSVAR, "DateDownload", strCurrDate)
+                        retVal = True
                     End If
-                    request.DownloadFile(RemoteUri, Application.StartupPath & "\ECUS4NETUpdateAuto.exe")
-                    Dim strCurrDate As String = Format(newDate, "dd/MM/yyyy")
-
-                    RegWriteRegistry(Reg_Key_LocalMachine, Reg_Key_ECUSVAR, "DateDownload", strCurrDate)
-                    retVal = True
                 End If
-            End If
+            End Using
         Catch ex As Exception
             Try
                 ErrHandle(ex, "CopyURLFile")
             Catch ex1 As Exception
             End Try
-            Return True
+            Return False
         End Try
 
         Return retVal
