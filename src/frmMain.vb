@@ -21,7 +21,7 @@ Partial Public Class frmMain
 
         If isDownloading = True Then Exit Sub
         If isShow = True Then
-            Dim hasUpdate As Boolean = Me.checkUpdateProduct()
+            Me.checkUpdateProduct()
         End If
     End Sub
 
@@ -85,7 +85,6 @@ Partial Public Class frmMain
 
     Public Function CopyURLToFile(ByVal RemoteUri As String) As Boolean
 
-        Dim asmname As String = Reflection.Assembly.GetEntryAssembly.GetName.Name
         Dim retVal As Boolean = False
         Try
             Using request As New WebClient
