@@ -18,14 +18,14 @@ Public Class frmErrHandle
 
         If Not (ex Is Nothing) Then
             txtErrorDescription.Text = ex.Message
-            txtErrorDescription.Text &= Chr(13) & Chr(10) & "========================================" & Chr(13) & Chr(10)
+            txtErrorDescription.Text &= vbCrLf & "========================================" & vbCrLf
             txtErrorDescription.Text &= ex.StackTrace
         End If
 
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDong.Click
+    Private Sub cmdDong_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDong.Click
         Me.Close()
     End Sub
 End Class
