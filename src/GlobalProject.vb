@@ -43,15 +43,15 @@ Public Module GlobalProject
         End Try
     End Function
 
-    Public Function MsgBox(ByVal prompt As String, ByVal buttons As Integer, ByVal icon As Integer) As MsgBoxResult
-        Return Interaction.MsgBox(prompt, CType(buttons Or icon, MsgBoxStyle), Application.ProductName)
+    Public Function MsgBox(ByVal prompt As String, ByVal buttons As MsgBoxStyle, ByVal icon As MsgBoxStyle) As MsgBoxResult
+        Return Interaction.MsgBox(prompt, buttons Or icon, Application.ProductName)
     End Function
 
     Public Sub checkFont()
         For Each family As FontFamily In FontFamily.Families
             If family.Name = "Microsoft Sans Serif" Then Exit Sub
         Next
-        MsgBox("Máy tính chưa cài font Microsoft Sans Serif, chữ tiếng Việt có thể không hiển thị đúng.", 0, 48)
+        MsgBox("Máy tính chưa cài font Microsoft Sans Serif, chữ tiếng Việt có thể không hiển thị đúng.", vbOKOnly, vbExclamation)
     End Sub
 
 End Module

@@ -153,7 +153,7 @@ Partial Public Class frmMain
 
     Private Sub mnuThoat_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuThoat.Click
 
-        If GlobalProject.MsgBox("Bạn có chắc chắn thoát khỏi chương trình không?", 4, 0) = vbYes Then
+        If GlobalProject.MsgBox("Bạn có chắc chắn thoát khỏi chương trình không?", vbYesNo, 0) = vbYes Then
             Me.Close()
         End If
     End Sub
