@@ -158,7 +158,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub ThôngTinSảnPhẩmToolStripMenuItem_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ThôngTinSảnPhẩmToolStripMenuItem.Click
+    Private Sub ThôngTinSảnPhẩmToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ThôngTinSảnPhẩmToolStripMenuItem.Click
         frmThongTinSP.ShowDialog()
     End Sub
 
