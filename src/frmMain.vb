@@ -160,6 +160,7 @@ Partial Public Class frmMain
 
     Private Sub ThôngTinSảnPhẩmToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ThôngTinSảnPhẩmToolStripMenuItem.Click
         frmThongTinSP.ShowDialog()
+        frmThongTinSP.Dispose()
     End Sub
 
     Public Sub New()
